@@ -204,7 +204,6 @@ Partial Public Class OBJjQListview
     End Function
 
     Protected Overrides Function BuildHTMLString(Optional ByVal rgbString As String = "") As String
-        m_themeItem = ObjectName
         Dim addedDummy As Boolean
         Dim html As String = ""
         Dim idx As Integer
@@ -293,8 +292,8 @@ Partial Public Class OBJjQListview
                 End If
                 If item.m_bubbleVisible Then
                     line &= "<span class=""ui-li-count"""
-                    If m_themeBubbleCategorie <> "None" Then
-                        line = line & " data-count-theme=""" & m_themeBubbleCategorie & """"
+                    If m_themeBubbleItem <> "None" Then
+                        line = line & " data-count-theme=""" & m_themeBubbleItem & """"
                     End If
                     line = line & ">" & CStr(item.m_bubbleCount) & "</span>"
                 End If

@@ -113,6 +113,21 @@ Public Class ListviewTests
     End Sub
 
     <Fact>
+    Public Sub ExportKeepsTheItemThemeAndUsesTheItemCountTheme()
+        Dim obj As OBJjQListview = Join("themed")
+        obj.m_themeItem = "b"
+        obj.m_themeBubbleItem = "c"
+        obj.m_themeBubbleCategorie = "e"
+        Dim mail As jQListItem = AddItem(obj, "Mail")
+        mail.m_bubbleVisible = True
+        mail.m_bubbleCount = 3
+        Dim html As String = ExportedPage(obj)
+        Assert.Equal("b", obj.m_themeItem)
+        Assert.Contains("<ul id=""themed"" data-role=""listview"" data-theme=""b""", html)
+        Assert.Contains(">Mail<span class=""ui-li-count"" data-count-theme=""c"">3</span></a>", html)
+    End Sub
+
+    <Fact>
     Public Sub CopyFromGivesEqualEntriesButNotTheSameInstances()
         Dim source As OBJjQListview = Filled("source")
         Dim copy As OBJjQListview = Join("copy")
