@@ -8,7 +8,6 @@ Public Class TabjQListview
 
     Private Shared ReadOnly THEMES As String() = {"None", "a", "b", "c", "d", "e"}
     Private m_obj As OBJjQListview
-    Private m_objwrp As CLMObject
     Private m_filling As Boolean
     Private m_layout As New TableLayoutPanel With {.ColumnCount = 2, .Dock = DockStyle.Fill, .AutoScroll = True}
     Friend cboThemeItem As ComboBox = AddRow("Item theme", UCItemEditor.NewChoice(THEMES))
@@ -29,7 +28,6 @@ Public Class TabjQListview
 
     Public Sub New(ByVal obj As OBJjQListview, ByVal objwrp As CLMObject)
         m_obj = obj
-        m_objwrp = objwrp
         m_layout.Controls.Add(New Label With {.Text = "Entries", .AutoSize = True})
         m_layout.Controls.Add(lstItems)
         m_layout.Controls.Add(btnAdd)
@@ -65,7 +63,6 @@ Public Class TabjQListview
 
     Public Sub Reset(ByVal obj As OBJjQListview, ByVal objwrp As CLMObject)
         m_obj = obj
-        m_objwrp = objwrp
         Init()
     End Sub
 
