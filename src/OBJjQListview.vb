@@ -213,7 +213,7 @@ Partial Public Class OBJjQListview
         If m_numberedItems Then
             listTag = "ol"
         End If
-        Dim linkStart, linkEnd, splitLink, dataIcon, leftLink, rightLink As String
+        Dim linkStart, linkEnd, splitLink, dataIcon, dataTheme, leftLink, rightLink As String
         line = "<" & listTag & " id=""" & ObjectName & """ data-role=""listview"""
         If m_themeItem <> "None" Then
             line = line & " data-theme=""" & m_themeItem & """"
@@ -246,10 +246,14 @@ Partial Public Class OBJjQListview
         For idx = 0 To m_items.Count - 1
             item = CType(m_items(idx), jQListItem)
             If item.m_itemType = UCItemEditor.ITEM_TYPE.CATEGORY Then
+                dataTheme = ""
+                If m_themeCategorie <> "None" Then
+                    dataTheme = " data-theme=""" & m_themeCategorie & """"
+                End If
                 If item.m_caption <> "" Then
-                    line = "<li data-theme=""" & m_themeItem & """ data-role=""list-divider"" " & getTextFontClasses(m_textFontCategory) & ">" & item.m_caption
+                    line = "<li" & dataTheme & " data-role=""list-divider"" " & getTextFontClasses(m_textFontCategory) & ">" & item.m_caption
                 Else
-                    line = "<li data-theme=""" & m_themeItem & """ data-role=""list-divider"" " & getTextFontClasses(m_textFontCategory) & ">&nbsp;"
+                    line = "<li" & dataTheme & " data-role=""list-divider"" " & getTextFontClasses(m_textFontCategory) & ">&nbsp;"
                 End If
                 ' Category counts are computed only when dividers are not generated automatically.
                 If m_auto_bubbles And Not m_auto_categorie Then

@@ -90,7 +90,7 @@ Public Class ListviewTests
         obj.GetListItem(1).m_bubbleVisible = False
         Dim html As String = ExportedPage(obj)
         Assert.Contains("<ul id=""menu"" data-role=""listview"" data-inset=""true"">" & vbCrLf &
-                        "<li data-theme=""None"" data-role=""list-divider"" class = """">Fruit<span class=""ui-li-count"">2</span></li>" & vbCrLf &
+                        "<li data-role=""list-divider"" class = """">Fruit<span class=""ui-li-count"">2</span></li>" & vbCrLf &
                         "<li data-icon=""star"" class = """"><a href=""apple.html"" data-transition=""pop"">Red apple<img src=""apple.png"" class=""ui-li-icon""></a><a href=""#buy"" data-transition=""flip""></a></li>" & vbCrLf &
                         "<li data-icon=""false"" class = """"><a href=''>&nbsp;</a></li>" & vbCrLf & "</ul>", html)
     End Sub
@@ -113,9 +113,11 @@ Public Class ListviewTests
     End Sub
 
     <Fact>
-    Public Sub ExportKeepsTheItemThemeAndUsesTheItemCountTheme()
+    Public Sub ExportKeepsTheItemThemeAndGivesCountsAndDividersTheirOwnThemes()
         Dim obj As OBJjQListview = Join("themed")
         obj.m_themeItem = "b"
+        obj.m_themeCategorie = "d"
+        AddItem(obj, "Inbox", UCItemEditor.ITEM_TYPE.CATEGORY)
         obj.m_themeBubbleItem = "c"
         obj.m_themeBubbleCategorie = "e"
         Dim mail As jQListItem = AddItem(obj, "Mail")
@@ -125,6 +127,7 @@ Public Class ListviewTests
         Assert.Equal("b", obj.m_themeItem)
         Assert.Contains("<ul id=""themed"" data-role=""listview"" data-theme=""b""", html)
         Assert.Contains(">Mail<span class=""ui-li-count"" data-count-theme=""c"">3</span></a>", html)
+        Assert.Contains("<li data-theme=""d"" data-role=""list-divider"" class = """">Inbox<", html)
     End Sub
 
     <Fact>
