@@ -218,8 +218,11 @@ Partial Public Class OBJjQListview
         If m_themeItem <> "None" Then
             line = line & " data-theme=""" & m_themeItem & """"
         End If
+        ' The dividers carry the divider theme too, or no theme when it is None.
+        dataTheme = ""
         If m_themeCategorie <> "None" Then
             line = line & " data-dividertheme=""" & m_themeCategorie & """"
+            dataTheme = " data-theme=""" & m_themeCategorie & """"
         End If
         If m_roundedcorners Then
             ' Only reached when the flag is True, so this always writes "true".
@@ -246,10 +249,6 @@ Partial Public Class OBJjQListview
         For idx = 0 To m_items.Count - 1
             item = CType(m_items(idx), jQListItem)
             If item.m_itemType = UCItemEditor.ITEM_TYPE.CATEGORY Then
-                dataTheme = ""
-                If m_themeCategorie <> "None" Then
-                    dataTheme = " data-theme=""" & m_themeCategorie & """"
-                End If
                 If item.m_caption <> "" Then
                     line = "<li" & dataTheme & " data-role=""list-divider"" " & getTextFontClasses(m_textFontCategory) & ">" & item.m_caption
                 Else
