@@ -191,8 +191,7 @@ Partial Public Class OBJjQListview
     ''' plain text gives class = "".
     ''' </summary>
     Public Function getTextFontClasses(ByVal textFont As LMUtilRes10.CLogFont) As String
-        Dim classes As String = ""
-        classes = "class = """
+        Dim classes As String = "class = """
         If textFont.lfItalic = 1 Then
             classes &= " text-italic "
         End If
@@ -352,9 +351,9 @@ Partial Public Class OBJjQListview
         bMove = True
         bForceProportional = False
         ' Full-width objects are not anchored left or right. Others are anchored on both sides.
-        bLeft = If(m_objectwrp.IsFullWidth = 0, True, False)
+        bLeft = m_objectwrp.IsFullWidth = 0
         bTop = False
-        bRight = If(m_objectwrp.IsFullWidth = 0, True, False)
+        bRight = m_objectwrp.IsFullWidth = 0
         bBottom = False
     End Sub
 
